@@ -1,0 +1,139 @@
+using System;
+using System.Data;
+using System.Windows.Forms;
+using Microsoft.VisualBasic;
+using Microsoft.VisualBasic.CompilerServices;
+
+namespace Pacientes
+{
+    public partial class Proba
+    {
+        public Proba()
+        {
+            Load += Form1_Load;
+            FormClosed += Form1_FormClosed;
+            MiConnexion = new System.Data.OleDb.OleDbConnection();
+            NombreDeLaDBParaTrabajar = "Pruebavisu.accdb";
+            FraseDeConnexion = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + NombreDeLaDBParaTrabajar;
+            InitializeComponent();
+            Button1.Click += Button1_Click;
+        }
+        private System.Data.OleDb.OleDbConnection MiConnexion;
+        private string NombreDeLaDBParaTrabajar;
+        private string FraseDeConnexion;
+        private void Form1_FormClosed(System.Object sender, System.Windows.Forms.FormClosedEventArgs e)
+        {
+            // The connection opened in Form1_Load lives until the form closes.
+            MiConnexion.Dispose();
+        }
+
+        private void Form1_Load(object sender, System.EventArgs e)
+        {
+            try
+            {
+                MiConnexion.ConnectionString = FraseDeConnexion;
+                MiConnexion.Open();
+            }
+            catch (Exception ex)
+            {
+                Interaction.MsgBox("No se conceto con la Base de Datos " + ex.Message, MsgBoxStyle.Critical, "Aviso");
+            }
+        }
+
+
+        private void Button1_Click(object sender, System.EventArgs e)
+        {
+            int Dataa, DiaIn, DiaOut, j, TotalDias, DiasMesin, DiasMesout, MesAbuscar;
+            string MiConsulta;
+            if (TBMese.Text == string.Empty)
+                return;
+            // Non-numeric text makes Conversions.ToInteger throw.
+            MesAbuscar = Conversions.ToInteger(TBMese.Text);
+            TotalDias = 0;
+            // Dates are stored as yyyyMMdd text, so MID(...,5,2) is the month. Rows qualify when
+            // entry is in the target month or the month before, and exit is in the target month or
+            // later.
+            MiConsulta = "SELECT * FROM LaTablaDeLosOperaciones WHERE " + "(VAL(MID(DateIn, 5, 2)) = '" + MesAbuscar + "' OR VAL(MID(DateIn, 5, 2)) = '" + (MesAbuscar - 1) + "') " + " AND (VAL(MID(DateOut, 5, 2)) >= '" + MesAbuscar + "') ";
+            var MiAdaptadorDeDatos = new System.Data.OleDb.OleDbDataAdapter(MiConsulta, MiConnexion);
+            var MiDataSet = new DataSet();
+            MiAdaptadorDeDatos.Fill(MiDataSet);
+            // With no rows the grid keeps whatever it was bound to before.
+            if (MiDataSet.Tables[0].Rows.Count > 0)
+                DataGridView1.DataSource = MiDataSet.Tables[0];
+            j = 0;
+            int loopTo = checked(MiDataSet.Tables[0].Rows.Count - 1);
+            for (int i = j; i <= loopTo; i++)
+            {
+                // Fixed positions: 0-3 year, 4-5 month, 6-7 day. For example, "20240215" gives
+                // 2024, 2 and 15.
+                Dataa = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(0, 4));
+                DiasMesin = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(4, 2));
+                DiasMesout = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(4, 2));
+                DiaIn = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(6, 2));
+                DiaOut = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(6, 2));
+                // The entry year sets February's length. The exit year is not consulted.
+                var NumeroHastaFin = NumeroDiasHastaFinesMese(Dataa, MesAbuscar);
+                int TotalDiasMes = 0;
+                // Entry and exit in the same month count nights, so the exit day is excluded.
+                // Entry 3 and exit 10 give 7.
+                if (DiasMesin == MesAbuscar & DiasMesout == MesAbuscar)
+                    TotalDiasMes = checked(DiaOut - DiaIn);
+                // Entered earlier and left this month: days 1 through DiaOut.
+                if (DiasMesin < MesAbuscar & DiasMesout == MesAbuscar)
+                    TotalDiasMes = DiaOut;
+                // Spans the whole month, giving its full length.
+                if (DiasMesin < MesAbuscar & DiasMesout > MesAbuscar)
+                    TotalDiasMes = NumeroHastaFin;
+                // Entered this month and left later: inclusive to month end. In a 30-day month,
+                // entry 25 gives 6.
+                if (DiasMesin == MesAbuscar & DiasMesout > MesAbuscar)
+                    TotalDiasMes = checked(NumeroHastaFin - DiaIn + 1);
+                TotalDias = checked(TotalDias + TotalDiasMes);
+            }
+
+            TBDias.Text = Conversions.ToString(TotalDias);
+            MiAdaptadorDeDatos.Dispose();
+        }
+
+        /// <summary>
+        /// Switches on Mese - 1, so case 1 is February. Values outside 1-12 fall to 30.
+        /// </summary>
+        private int NumeroDiasHastaFinesMese(int SigloAno, int Mese)
+        {
+            switch (Mese - 1)
+            {
+                case 1:
+                    {
+                        return checked(28 + EsBisiesto(SigloAno));
+                    }
+                case 0:
+                case 2:
+                case 4:
+                case 6:
+                case 7:
+                case 9:
+                case 11:
+                    {
+                        return 31;
+                    }
+                default:
+                    {
+                        return 30;
+                    }
+            }
+        }
+
+        /// <summary>
+        /// Returns 1 for a leap year, else 0. 2024 and 2000 give 1; 1900 gives 0.
+        /// </summary>
+        private byte EsBisiesto(int SigloAno)
+        {
+            int Century, YearInCentury;
+            Century = SigloAno / 100;
+            YearInCentury = checked(SigloAno - (Century * 100));
+            if ((YearInCentury > 0 && YearInCentury % 4 == 0) | (YearInCentury == 0 && Century % 4 == 0))
+                return 1;
+            return 0;
+        }
+    }
+}
