@@ -144,7 +144,7 @@ Public Class Form1
 
             'Empecemos a recorrer todase las filas del data, desde el inicio de la medición
 
-            Do While (FilGrid < DataGridView1.Rows.Count - 1)
+            Do While (FilGrid < DataGridView1.Rows.Count)
 
                 'Buscar en la Fila de fechas de excel (columnas 2-200) la celda
                 'que coteja con la fecha de medicion
@@ -155,7 +155,7 @@ Public Class Form1
                 Do
                     Pexcel = m_Excel.Cells(1, Reng).Text
                     'encontró la misma Fecha para ese paciente en el gridview y en Excel
-                    If Pexcel = DataGridView1.Item(iFechamedicion, FilaFechas).Value Then
+                    If Pexcel = DataGridView1.Item(iFechamedicion, FilGrid).Value Then
                         iCol = Reng
                         Exit Do
                     Else

@@ -55,6 +55,48 @@ Public Class Form1Tests
         Return Enumerable.Range(0, Rejilla.Rows.Count).Select(Function(r) String.Join(" ", Rejilla.Item("Paciente", r).Value, Rejilla.Item("FechaRecepcion", r).Value, Rejilla.Item("VALOR", r).Value)).ToArray()
     End Function
 
+    ''' <summary>Row Fila (1-based) of the sheet that Button2 printed: column A, then each value as date=value.</summary>
+    Private Shared Function Bloque(Hoja As String, Fila As Integer) As String
+        Dim Celdas = Hoja.Split({Environment.NewLine}, StringSplitOptions.None).Select(Function(l) l.Split(ControlChars.Tab)).ToArray()
+        Return String.Join(" ", Celdas(Fila - 1).Select(Function(c, i) If(i = 0, c, If(c = "", Nothing, Celdas(0)(i) & "=" & c))).Where(Function(c) c IsNot Nothing))
+    End Function
+
+    <Fact>
+    Public Sub ExportPutsEachValueUnderItsDateInItsPatientBlock()
+        CrearBase({"Ana", "Glucosa", #12/14/2026#, 90}, {"Ana", "Glucosa", #12/15/2026#, 95}, {"Ana", "Glucosa", #12/16/2026#, 99},
+                  {"Beto", "Glucosa", #12/14/2026#, 101}, {"Beto", "Glucosa", #12/16/2026#, 102}, {"Carla", "Glucosa", #12/15/2026#, 88})
+        Using Forma = Abrir(#10/16/2026#, #12/16/2026#)
+            Pulsar(Forma, "Button1")
+            Dim Hoja = Pulsar(Forma, "Button2")
+            Assert.StartsWith("Date" & ControlChars.Tab & "10/16/2026" & ControlChars.Tab & "10/17/2026", Hoja)
+            Assert.Equal("Ana 12/14/2026=90 12/15/2026=95 12/16/2026=99", Bloque(Hoja, 3))
+            Assert.Equal("Glucosa", Bloque(Hoja, 4))
+            Assert.Equal("Beto 12/14/2026=101 12/16/2026=102", Bloque(Hoja, 6))
+            Assert.Equal("Carla 12/15/2026=88", Bloque(Hoja, 9))
+            Assert.Equal("Glucosa", Bloque(Hoja, 10))
+            Forma.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExportSortsEachPatientsRowsByDate()
+        CrearBase({"Ana", "Glucosa", #1/2/2027#, 1}, {"Ana", "Glucosa", #12/30/2026#, 2})
+        Using Forma = Abrir(#12/29/2026#, #1/3/2027#)
+            Pulsar(Forma, "Button1")
+            Assert.Equal({"Ana 2/1/2027 1", "Ana 30/12/2026 2"}, Filas(Forma))
+            Assert.Equal("Ana 12/30/2026=2 01/02/2027=1", Bloque(Pulsar(Forma, "Button2"), 3))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExportOfAnEmptyGridRunsTheQuery()
+        CrearBase({"Ana", "Glucosa", #12/14/2026#, 90})
+        Using Forma = Abrir(#12/1/2026#, #12/31/2026#)
+            Assert.Equal("", Pulsar(Forma, "Button2"))
+            Assert.Equal({"Ana 14/12/2026 90"}, Filas(Forma))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub LoadListsEachMeasurementNameOnce()
         CrearBase({"Ana", "Glucosa", #12/14/2026#, 90}, {"Beto", "Glucosa", #12/14/2026#, 101}, {"Ana", "Presion", #12/15/2026#, 120})
