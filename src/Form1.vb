@@ -13,6 +13,8 @@ Public Class Form1
     Dim m_Excel As New Excel.Application
     Dim FechaPrimera As Date
     Dim FechaUltima As Date
+    ' Set once the export has rewritten the grid's dates to MM/dd/yyyy, until the next query.
+    Dim FechasCambiadas As Boolean
 
     Private Sub Form1_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
 
@@ -22,6 +24,7 @@ Public Class Form1
             CType(m_Excel.ActiveWorkbook, Excel._Workbook).Close()
         Catch
         End Try
+        m_Excel.Quit()
         m_Excel = Nothing
     End Sub
 
@@ -50,7 +53,7 @@ Public Class Form1
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         FechaPrimera = DateTimePicker1.Value
         FechaUltima = DateTimePicker2.Value
-        Dim Consulta As String = "SELECT * FROM Pacientes  Where Column1 BETWEEN #" & FechaPrimera.ToString("dd/MM/yyyy") & "# AND #" & FechaUltima.ToString("dd/MM/yyyy") & "# AND NombreMedicion = ? ORDER BY Paciente ASC, FechaRecepcion ASC, Column1 ASC"
+        Dim Consulta As String = "SELECT * FROM Pacientes  Where Column1 BETWEEN #" & FechaPrimera.ToString("MM/dd/yyyy") & "# AND #" & FechaUltima.ToString("MM/dd/yyyy") & "# AND NombreMedicion = ? ORDER BY Paciente ASC, FechaRecepcion ASC, Column1 ASC"
         Dim adaptador As New OleDbDataAdapter(Consulta, cadena)
         ' OLE DB binds "?" markers by position and ignores the parameter name. Parameters must be
         ' added in the same order as the markers.
@@ -59,6 +62,7 @@ Public Class Form1
 
         adaptador.Fill(Datos)
         DataGridView1.DataSource = Datos.Tables(0)
+        FechasCambiadas = False
         ' Without the placeholder new row, Rows.Count counts only data rows, and the export loops
         ' rely on that count.
         DataGridView1.AllowUserToAddRows = False
@@ -108,7 +112,8 @@ Public Class Form1
             Next
 
             'Primero Cambiar Formato a la Fecha de Medición en el DataGridView de "dd/MM/yyyy" a "MM/dd/yyyy"
-            CambiarFechaMedicin(iFechamedicion)
+            If Not FechasCambiadas Then CambiarFechaMedicin(iFechamedicion)
+            FechasCambiadas = True
 
             'Ordenar el DGV con todos los datos por Paciente y por Fecha de Medición
             OrdonarDGV(iColPaciente, iFechamedicion)

@@ -22,6 +22,11 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
+        ''' <summary>Ends the application: its workbook closes unsaved.</summary>
+        Public Sub Quit()
+            ActiveWorkbook = Nothing
+        End Sub
+
         Public Property Visible As Boolean
             Get
                 Return m_Visible

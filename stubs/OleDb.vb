@@ -56,12 +56,13 @@ Namespace System.Data.OleDb
         End Function
 
         ''' <summary>
-        ''' #dd/MM/yyyy# becomes 'yyyy-MM-dd', MID becomes SUBSTR, and VAL(x) becomes CAST(x AS REAL),
-        ''' whose numeric affinity makes VAL(x) = '2' compare as numbers.
+        ''' #MM/dd/yyyy#, read month first as Access reads it, becomes 'yyyy-MM-dd', MID becomes
+        ''' SUBSTR, and VAL(x) becomes CAST(x AS REAL), whose numeric affinity makes VAL(x) = '2'
+        ''' compare as numbers.
         ''' </summary>
         Private Shared Function Traducir(Sql As String) As String
             Sql = Text.RegularExpressions.Regex.Replace(Sql, "#(\d{1,2})/(\d{1,2})/(\d{4})#",
-                Function(m) String.Format("'{0}-{1:00}-{2:00}'", m.Groups(3).Value, CInt(m.Groups(2).Value), CInt(m.Groups(1).Value)))
+                Function(m) String.Format("'{0}-{1:00}-{2:00}'", m.Groups(3).Value, CInt(m.Groups(1).Value), CInt(m.Groups(2).Value)))
             Sql = Text.RegularExpressions.Regex.Replace(Sql, "\bMID\(", "SUBSTR(", Text.RegularExpressions.RegexOptions.IgnoreCase)
             Return Text.RegularExpressions.Regex.Replace(Sql, "\bVAL\(((?>[^()]+|\((?<n>)|\)(?<-n>))*(?(n)(?!)))\)", "CAST($1 AS REAL)",
                 Text.RegularExpressions.RegexOptions.IgnoreCase)

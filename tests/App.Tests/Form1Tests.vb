@@ -74,6 +74,8 @@ Public Class Form1Tests
             Assert.Equal("Beto 12/14/2026=101 12/16/2026=102", Bloque(Hoja, 6))
             Assert.Equal("Carla 12/15/2026=88", Bloque(Hoja, 9))
             Assert.Equal("Glucosa", Bloque(Hoja, 10))
+            ' A second export, with no query between, writes the same sheet again.
+            Assert.EndsWith(Hoja, Pulsar(Forma, "Button2"))
             Forma.Close()
         End Using
     End Sub
