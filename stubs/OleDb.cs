@@ -29,6 +29,7 @@ namespace System.Data.OleDb
     public class OleDbDataAdapter : IDisposable
     {
         private readonly SqliteDataAdapter Adaptador;
+        public SqliteCommand SelectCommand { get { return Adaptador.SelectCommand; } }
 
         public OleDbDataAdapter(string selectCommandText, OleDbConnection selectConnection)
         {
@@ -37,12 +38,15 @@ namespace System.Data.OleDb
 
         public int Fill(DataSet dataSet)
         {
+            // OLE DB binds "?" markers by position: unnamed SQLite parameters bind the same way.
+            foreach (SqliteParameter Parametro in SelectCommand.Parameters)
+                Parametro.ParameterName = null;
             return Adaptador.Fill(dataSet);
         }
 
         /// <summary>
         /// MID becomes SUBSTR, and VAL(x) becomes CAST(x AS REAL), whose numeric affinity makes
-        /// VAL(x) = '2' compare as numbers.
+        /// VAL(x) = '2' compare as numbers. IIF is SQLite's as well.
         /// </summary>
         private static string Traducir(string Sql)
         {

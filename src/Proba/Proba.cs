@@ -47,19 +47,25 @@ namespace Pacientes
             string MiConsulta;
             if (TBMese.Text == string.Empty)
                 return;
-            // Non-numeric text makes Conversions.ToInteger throw.
-            MesAbuscar = Conversions.ToInteger(TBMese.Text);
+            // Text that is not a whole number changes nothing, as an empty box does.
+            if (!int.TryParse(TBMese.Text, out MesAbuscar))
+                return;
             TotalDias = 0;
-            // Dates are stored as yyyyMMdd text, so MID(...,5,2) is the month. Rows qualify when
-            // entry is in the target month or the month before, and exit is in the target month or
-            // later.
-            MiConsulta = "SELECT * FROM LaTablaDeLosOperaciones WHERE " + "(VAL(MID(DateIn, 5, 2)) = '" + MesAbuscar + "' OR VAL(MID(DateIn, 5, 2)) = '" + (MesAbuscar - 1) + "') " + " AND (VAL(MID(DateOut, 5, 2)) >= '" + MesAbuscar + "') ";
+            // Dates are stored as yyyyMMdd text, so MID(...,1,6) is yyyyMM and MID(...,5,2) the
+            // month. The searched month is its first occurrence from the entry on, in the entry year
+            // or the next; rows qualify when exit is in that month or later.
+            MiConsulta = "SELECT * FROM LaTablaDeLosOperaciones WHERE " + "VAL(MID(DateOut, 1, 6)) >= VAL(MID(DateIn, 1, 4)) * 100 + IIF(VAL(MID(DateIn, 5, 2)) > ?, 100, 0) + ?";
             var MiAdaptadorDeDatos = new System.Data.OleDb.OleDbDataAdapter(MiConsulta, MiConnexion);
+            // OLE DB binds "?" markers by position and ignores the parameter name.
+            MiAdaptadorDeDatos.SelectCommand.Parameters.AddWithValue("@MesDeEntrada", MesAbuscar);
+            MiAdaptadorDeDatos.SelectCommand.Parameters.AddWithValue("@Mes", MesAbuscar);
             var MiDataSet = new DataSet();
             MiAdaptadorDeDatos.Fill(MiDataSet);
-            // With no rows the grid keeps whatever it was bound to before.
+            // With no rows the grid is emptied, so it never shows an earlier search's stays.
             if (MiDataSet.Tables[0].Rows.Count > 0)
                 DataGridView1.DataSource = MiDataSet.Tables[0];
+            else
+                DataGridView1.DataSource = null;
             j = 0;
             int loopTo = checked(MiDataSet.Tables[0].Rows.Count - 1);
             for (int i = j; i <= loopTo; i++)
@@ -68,10 +74,18 @@ namespace Pacientes
                 // 2024, 2 and 15.
                 Dataa = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(0, 4));
                 DiasMesin = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(4, 2));
-                DiasMesout = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(4, 2));
+                // Months are counted from January of the entry year, so January of the next is 13.
+                DiasMesout = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(4, 2)) + 12 * (Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(0, 4)) - Dataa);
                 DiaIn = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(6, 2));
                 DiaOut = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(6, 2));
-                // The entry year sets February's length. The exit year is not consulted.
+                // A searched month before the entry month falls in the next year: months are then
+                // counted from that year, which also sets February's length.
+                if (DiasMesin > MesAbuscar)
+                {
+                    DiasMesin -= 12;
+                    DiasMesout -= 12;
+                    Dataa++;
+                }
                 var NumeroHastaFin = NumeroDiasHastaFinesMese(Dataa, MesAbuscar);
                 int TotalDiasMes = 0;
                 // Entry and exit in the same month count nights, so the exit day is excluded.

@@ -65,11 +65,24 @@ public class ProbaTests
             Assert.Equal(Dias, Buscar<TextBox>(Forma, "TBDias").Text);
     }
 
-    [Fact]
-    public void AnEmptyMonthChangesNothing()
+    // A December entry, and a stay over whole months, both across the turn of the year.
+    [Theory]
+    [InlineData("1", "36")]
+    [InlineData("12", "43")]
+    public void CountsStaysAcrossTheTurnOfTheYear(string Mes, string Dias)
+    {
+        CrearBase("20231220", "20240105", "20231101", "20240310");
+        using (var Forma = Contar(Mes))
+            Assert.Equal(Dias, Buscar<TextBox>(Forma, "TBDias").Text);
+    }
+
+    [Theory]
+    [InlineData("")]
+    [InlineData("feb")]
+    public void AnEmptyOrNonNumericMonthChangesNothing(string Mes)
     {
         CrearBase("20240203", "20240210");
-        using (var Forma = Contar(""))
+        using (var Forma = Contar(Mes))
         {
             Assert.Equal("", Buscar<TextBox>(Forma, "TBDias").Text);
             Assert.Null(Buscar<DataGridView>(Forma, "DataGridView1").DataSource);
