@@ -6,7 +6,7 @@ Imports Excel = Microsoft.Office.Interop.Excel
 Namespace Pacientes
 Public Class Form1
 
-    Dim cadena As New OleDbConnection
+    Dim Conexion As New OleDbConnection
     ''' <summary>
     ''' Excel starts when the form is created, not when the export runs.
     ''' </summary>
@@ -18,7 +18,7 @@ Public Class Form1
 
     Private Sub Form1_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
 
-        cadena.Dispose()
+        Conexion.Dispose()
         ' Exceptions are ignored because no workbook may be open when the form closes.
         Try
             CType(m_Excel.ActiveWorkbook, Excel._Workbook).Close()
@@ -31,8 +31,8 @@ Public Class Form1
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             ' A relative Data Source is resolved against the process's current directory.
-            cadena.ConnectionString = "Provider=Microsoft.ACE.OLEDB.16.0; Data Source=Pruebavisu.accdb"
-            cadena.Open()
+            Conexion.ConnectionString = "Provider=Microsoft.ACE.OLEDB.16.0; Data Source=Pruebavisu.accdb"
+            Conexion.Open()
             Mostrar()
             LLENAR()
         Catch ex As Exception
@@ -45,7 +45,7 @@ Public Class Form1
         Dim adaptador As New OleDbDataAdapter
         Dim Datos As New DataSet
         Dim Consulta As String = "Select *From Pacientes"
-        adaptador = New OleDbDataAdapter(Consulta, cadena)
+        adaptador = New OleDbDataAdapter(Consulta, Conexion)
         Datos.Tables.Add("Pacientes")
         adaptador.Fill(Datos.Tables("Pacientes"))
     End Sub
@@ -54,7 +54,7 @@ Public Class Form1
         FechaPrimera = DateTimePicker1.Value
         FechaUltima = DateTimePicker2.Value
         Dim Consulta As String = "SELECT * FROM Pacientes  Where Column1 BETWEEN #" & FechaPrimera.ToString("MM/dd/yyyy") & "# AND #" & FechaUltima.ToString("MM/dd/yyyy") & "# AND NombreMedicion = ? ORDER BY Paciente ASC, FechaRecepcion ASC, Column1 ASC"
-        Dim adaptador As New OleDbDataAdapter(Consulta, cadena)
+        Dim adaptador As New OleDbDataAdapter(Consulta, Conexion)
         ' OLE DB binds "?" markers by position and ignores the parameter name. Parameters must be
         ' added in the same order as the markers.
         adaptador.SelectCommand.Parameters.AddWithValue("@NombreMedicion", Me.ComboBox1.Text)
@@ -70,22 +70,22 @@ Public Class Form1
     End Sub
 
     Private Sub LLENAR()
-        Dim literal As New OleDbDataAdapter("SELECT distinct NombreMedicion From Pacientes", cadena)
-        Dim defil As New DataTable
-        literal.Fill(defil)
-        ComboBox1.DataSource = defil
+        Dim adaptador As New OleDbDataAdapter("SELECT distinct NombreMedicion From Pacientes", Conexion)
+        Dim Nombres As New DataTable
+        adaptador.Fill(Nombres)
+        ComboBox1.DataSource = Nombres
         ComboBox1.DisplayMember = "NombreMedicion"
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
 
-        Dim i, FilGrid, Reng, UltimoPacAnterior, FilaFechas As Integer
-        Dim IndiceCol As Integer
+        Dim i, FilGrid, Reng, MaxFilasEnColumna, FilaFechas As Integer
+        Dim IndiceFila As Integer
         Dim iColPaciente, iColValor, iColNombre, iCol, UltimaFilaExcel As Integer
         Dim PArr As String
         Dim Pexcel As String
         Dim StrIndicador As String
-        Dim j, FilaInicio, StrColAnterior As Integer
+        Dim j, FilaInicio, FilasEnColumna As Integer
         Dim UltimaFechaMedicionAntes As Date
 
         If DataGridView1.Rows.Count < 1 Then
@@ -112,11 +112,11 @@ Public Class Form1
             Next
 
             'Primero Cambiar Formato a la Fecha de Medición en el DataGridView de "dd/MM/yyyy" a "MM/dd/yyyy"
-            If Not FechasCambiadas Then CambiarFechaMedicin(iFechamedicion)
+            If Not FechasCambiadas Then CambiarFechaMedicion(iFechamedicion)
             FechasCambiadas = True
 
             'Ordenar el DGV con todos los datos por Paciente y por Fecha de Medición
-            OrdonarDGV(iColPaciente, iFechamedicion)
+            OrdenarDGV(iColPaciente, iFechamedicion)
 
 
             m_Excel.Visible = True
@@ -137,12 +137,12 @@ Public Class Form1
 
             ' Row 1 holds "Date" in column A, then one column per day from FechaPrimera to
             ' FechaUltima inclusive. For example, the 1st to the 3rd fills columns B, C and D.
-            m_Excel.Cells(1, 1) = "Date"
+            m_Excel.Cells(FilaFechas, 1) = "Date"
             Reng = 2
 
             'Este CiclopAra poner las Fechas 
             Do While UltimaFechaMedicionAntes <= FechaUltima
-                m_Excel.Cells(1, Reng) = UltimaFechaMedicionAntes
+                m_Excel.Cells(FilaFechas, Reng) = UltimaFechaMedicionAntes
                 Reng = Reng + 1
                 UltimaFechaMedicionAntes = UltimaFechaMedicionAntes.AddDays(1)
             Loop
@@ -158,7 +158,7 @@ Public Class Form1
                 ' text, so the header format must show the same MM/dd/yyyy text as the grid. If
                 ' nothing matches, iCol keeps its previous value.
                 Do
-                    Pexcel = m_Excel.Cells(1, Reng).Text
+                    Pexcel = m_Excel.Cells(FilaFechas, Reng).Text
                     'encontró la misma Fecha para ese paciente en el gridview y en Excel
                     If Pexcel = DataGridView1.Item(iFechamedicion, FilGrid).Value Then
                         iCol = Reng
@@ -172,10 +172,10 @@ Public Class Form1
                 'Nuevo Paciente
                 StrIndicador = DataGridView1.Item(iColPaciente, FilGrid).Value.ToString
                 ' Counts this patient's rows from FilGrid to the end. The count only equals the
-                ' block size because OrdonarDGV has made each patient's rows contiguous.
-                For IndiceCol = FilGrid To DataGridView1.Rows.Count - 1
+                ' block size because OrdenarDGV has made each patient's rows contiguous.
+                For IndiceFila = FilGrid To DataGridView1.Rows.Count - 1
                     'hay indicador iguales a la traté de hacerlo un índice
-                    If DataGridView1.Item(iColPaciente, IndiceCol).Value.ToString = StrIndicador Then
+                    If DataGridView1.Item(iColPaciente, IndiceFila).Value.ToString = StrIndicador Then
                         'la cantidad de indicadores que hay en el data gridview
                         i = i + 1
                     End If
@@ -191,17 +191,17 @@ Public Class Form1
 
                 'GuardarUltimo renglo antes del indicador para poder regresar la columna que se va a recorrer
 
-                StrColAnterior = 0
-                UltimoPacAnterior = 0
+                FilasEnColumna = 0
+                MaxFilasEnColumna = 0
                 FilaInicio = UltimaFilaExcel
                 'FilGrid cuenta todos los renglones que hay con un mismo indicador
                 For j = FilGrid To FilGrid + i - 1
 
                     m_Excel.Cells(UltimaFilaExcel, iCol) = DataGridView1.Item(iColValor, FilGrid).Value
 
-                    StrColAnterior = StrColAnterior + 1
-                    If StrColAnterior > UltimoPacAnterior Then
-                        UltimoPacAnterior = StrColAnterior
+                    FilasEnColumna = FilasEnColumna + 1
+                    If FilasEnColumna > MaxFilasEnColumna Then
+                        MaxFilasEnColumna = FilasEnColumna
                     End If
                     FilGrid = FilGrid + 1
                     UltimaFilaExcel = UltimaFilaExcel + 1
@@ -214,7 +214,7 @@ Public Class Form1
                     'Fecha siguiente
                     Pexcel = DataGridView1.Item(iFechamedicion, FilGrid).Value
                     'checar si hay medición de varios días contínuos  antes del siguiente renglón
-                    Do While PreparFecha(Pexcel) <> PreparFecha(PArr)
+                    Do While PrepararFecha(Pexcel) <> PrepararFecha(PArr)
                         'regresar la fila a la Colunma de la Fecha-18-9-2018-
                         Reng = Reng + 1
                         m_Excel.Cells(FilaFechas, Reng).select()
@@ -226,13 +226,13 @@ Public Class Form1
 
                         UltimaFilaExcel = FilaInicio
 
-                        StrColAnterior = 0
+                        FilasEnColumna = 0
                         iCol = Reng
                     Loop
                 Next
                 i = 0
                 ' The next block starts below this patient's tallest column of values.
-                UltimaFilaExcel = FilaInicio + (UltimoPacAnterior)
+                UltimaFilaExcel = FilaInicio + (MaxFilasEnColumna)
 
             Loop
 
@@ -244,7 +244,7 @@ Public Class Form1
     ''' and day, so "5/3/2024" becomes "03/05/2024". The cell must hold text with two slashes and
     ''' numeric parts, or Substring or CInt throws.
     ''' </summary>
-    Private Sub CambiarFechaMedicin(ColumnaFecha As Integer)
+    Private Sub CambiarFechaMedicion(ColumnaFecha As Integer)
         'Poner Columna de Fechas a formato mes/día/año
         Dim Dia, Mes, Año, FechaCompleta As String
         Dim PosicionBarra As Integer
@@ -266,28 +266,28 @@ Public Class Form1
     ''' Bubble sort on the patient name followed by the yyyyMMdd key, compared as strings. It swaps
     ''' the cell values one column at a time, so the rows must already be in MM/dd/yyyy form.
     ''' </summary>
-    Private Sub OrdonarDGV(ColumnaPaciente As Integer, ColumnaFecha As Integer)
+    Private Sub OrdenarDGV(ColumnaPaciente As Integer, ColumnaFecha As Integer)
         Dim Codigo1 As String
         Dim Codigo2 As String
         Dim RenglonT(DataGridView1.Columns.Count - 1) As String
-        Dim Ordenado As Boolean
+        Dim HuboCambio As Boolean
         Dim iColumna As Integer
         Dim iRenglon As Integer
 
-        Ordenado = True
+        HuboCambio = True
 
         ' Passes repeat until one full pass makes no swap.
-        While Ordenado = True
+        While HuboCambio = True
 
-            Ordenado = False
+            HuboCambio = False
 
             For iRenglon = 0 To DataGridView1.Rows.Count - 2
 
                 ' Construir Código de dos renglones consecutivos.  Código tiene que ser el nombre del Paciente más la Fecha de Medición
                 'Me fijo en la columna de Paciente y de Fechas
-                Codigo1 = PreparData(DataGridView1.Item(ColumnaPaciente, iRenglon).Value, DataGridView1.Item(ColumnaFecha, iRenglon).Value)
+                Codigo1 = PrepararCodigo(DataGridView1.Item(ColumnaPaciente, iRenglon).Value, DataGridView1.Item(ColumnaFecha, iRenglon).Value)
 
-                Codigo2 = PreparData(DataGridView1.Item(ColumnaPaciente, iRenglon + 1).Value, DataGridView1.Item(ColumnaFecha, iRenglon + 1).Value)
+                Codigo2 = PrepararCodigo(DataGridView1.Item(ColumnaPaciente, iRenglon + 1).Value, DataGridView1.Item(ColumnaFecha, iRenglon + 1).Value)
 
                 'Voy a ordenarlos de acuerdo al la primer letra
                 If Codigo1 > Codigo2 Then
@@ -306,7 +306,7 @@ Public Class Form1
 
                         DataGridView1.Item(iColumna, iRenglon + 1).Value = RenglonT(iColumna)
                     Next
-                    Ordenado = True
+                    HuboCambio = True
                 End If
 
             Next
@@ -315,30 +315,27 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Expects the MM/dd/yyyy text written by CambiarFechaMedicin, so the first part is the month.
+    ''' Expects the MM/dd/yyyy text written by CambiarFechaMedicion, so the first part is the month.
     ''' It returns year, month, day as one string: "03/05/2024" gives "20240305", which sorts
     ''' correctly as text. At least four characters must follow the last slash, and anything after
     ''' them is dropped.
     ''' </summary>
-    Private Function PreparFecha(Fecha As String) As String
-        Dim Dia, Mes, Año, FechaCompleta As String
+    Private Function PrepararFecha(FechaCompleta As String) As String
+        Dim Dia, Mes, Año As String
         Dim PosicionBarra As Integer
-        Dim Salida As String
 
-        'Sacar manualmente el día, el mes y el año de la fecha original
-        FechaCompleta = Fecha
+        'Sacar manualmente el mes, el día y el año de la fecha
         PosicionBarra = FechaCompleta.IndexOf("/")
-        Dia = FechaCompleta.Substring(0, PosicionBarra)
-        Mes = FechaCompleta.Substring(PosicionBarra + 1, FechaCompleta.LastIndexOf("/") - PosicionBarra - 1)
+        Mes = FechaCompleta.Substring(0, PosicionBarra)
+        Dia = FechaCompleta.Substring(PosicionBarra + 1, FechaCompleta.LastIndexOf("/") - PosicionBarra - 1)
         Año = FechaCompleta.Substring(FechaCompleta.LastIndexOf("/") + 1, 4)
         '        Year, month, day.  Month and day puestos a mano con ceros para completar dos dígitos
-        Salida = Año & Dia & Mes
-        Return Salida
+        Return Año & Mes & Dia
     End Function
 
-    Private Function PreparData(Patiente As String, FechaMedicion As String) As String
+    Private Function PrepararCodigo(Paciente As String, FechaMedicion As String) As String
         '        Year, month, day.  Month and day puestos a mano con ceros para completar dos dígitos
-        PreparData = Patiente & PreparFecha(FechaMedicion)
+        PrepararCodigo = Paciente & PrepararFecha(FechaMedicion)
     End Function
 End Class
 End Namespace
