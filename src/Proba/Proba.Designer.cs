@@ -11,7 +11,7 @@ namespace Pacientes
         {
             try
             {
-                if (disposing && components is object)
+                if (disposing && components != null)
                 {
                     components.Dispose();
                 }

@@ -10,8 +10,8 @@ namespace Pacientes
     {
         public Proba()
         {
-            Load += Form1_Load;
-            FormClosed += Form1_FormClosed;
+            Load += Proba_Load;
+            FormClosed += Proba_FormClosed;
             MiConnexion = new System.Data.OleDb.OleDbConnection();
             NombreDeLaDBParaTrabajar = "Pruebavisu.accdb";
             FraseDeConnexion = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + NombreDeLaDBParaTrabajar;
@@ -21,13 +21,13 @@ namespace Pacientes
         private System.Data.OleDb.OleDbConnection MiConnexion;
         private string NombreDeLaDBParaTrabajar;
         private string FraseDeConnexion;
-        private void Form1_FormClosed(System.Object sender, System.Windows.Forms.FormClosedEventArgs e)
+        private void Proba_FormClosed(object sender, System.Windows.Forms.FormClosedEventArgs e)
         {
-            // The connection opened in Form1_Load lives until the form closes.
+            // The connection opened in Proba_Load lives until the form closes.
             MiConnexion.Dispose();
         }
 
-        private void Form1_Load(object sender, System.EventArgs e)
+        private void Proba_Load(object sender, System.EventArgs e)
         {
             try
             {
@@ -43,7 +43,7 @@ namespace Pacientes
 
         private void Button1_Click(object sender, System.EventArgs e)
         {
-            int Dataa, DiaIn, DiaOut, j, TotalDias, DiasMesin, DiasMesout, MesAbuscar;
+            int AnoIn, DiaIn, DiaOut, TotalDias, MesIn, MesOut, MesAbuscar;
             string MiConsulta;
             if (TBMese.Text == string.Empty)
                 return;
@@ -54,7 +54,7 @@ namespace Pacientes
             // Dates are stored as yyyyMMdd text, so MID(...,1,6) is yyyyMM and MID(...,5,2) the
             // month. The searched month is its first occurrence from the entry on, in the entry year
             // or the next; rows qualify when exit is in that month or later.
-            MiConsulta = "SELECT * FROM LaTablaDeLosOperaciones WHERE " + "VAL(MID(DateOut, 1, 6)) >= VAL(MID(DateIn, 1, 4)) * 100 + IIF(VAL(MID(DateIn, 5, 2)) > ?, 100, 0) + ?";
+            MiConsulta = "SELECT * FROM LaTablaDeLosOperaciones WHERE VAL(MID(DateOut, 1, 6)) >= VAL(MID(DateIn, 1, 4)) * 100 + IIF(VAL(MID(DateIn, 5, 2)) > ?, 100, 0) + ?";
             var MiAdaptadorDeDatos = new System.Data.OleDb.OleDbDataAdapter(MiConsulta, MiConnexion);
             // OLE DB binds "?" markers by position and ignores the parameter name.
             MiAdaptadorDeDatos.SelectCommand.Parameters.AddWithValue("@MesDeEntrada", MesAbuscar);
@@ -66,46 +66,44 @@ namespace Pacientes
                 DataGridView1.DataSource = MiDataSet.Tables[0];
             else
                 DataGridView1.DataSource = null;
-            j = 0;
-            int loopTo = checked(MiDataSet.Tables[0].Rows.Count - 1);
-            for (int i = j; i <= loopTo; i++)
+            for (int i = 0; i < MiDataSet.Tables[0].Rows.Count; i++)
             {
                 // Fixed positions: 0-3 year, 4-5 month, 6-7 day. For example, "20240215" gives
                 // 2024, 2 and 15.
-                Dataa = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(0, 4));
-                DiasMesin = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(4, 2));
+                AnoIn = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(0, 4));
+                MesIn = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(4, 2));
                 // Months are counted from January of the entry year, so January of the next is 13.
-                DiasMesout = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(4, 2)) + 12 * (Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(0, 4)) - Dataa);
+                MesOut = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(4, 2)) + 12 * (Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(0, 4)) - AnoIn);
                 DiaIn = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateIn"].ToString().Substring(6, 2));
                 DiaOut = Conversions.ToInteger(MiDataSet.Tables[0].Rows[i]["DateOut"].ToString().Substring(6, 2));
                 // A searched month before the entry month falls in the next year: months are then
                 // counted from that year, which also sets February's length.
-                if (DiasMesin > MesAbuscar)
+                if (MesIn > MesAbuscar)
                 {
-                    DiasMesin -= 12;
-                    DiasMesout -= 12;
-                    Dataa++;
+                    MesIn -= 12;
+                    MesOut -= 12;
+                    AnoIn++;
                 }
-                var NumeroHastaFin = NumeroDiasHastaFinesMese(Dataa, MesAbuscar);
+                var NumeroHastaFin = NumeroDiasHastaFinesMese(AnoIn, MesAbuscar);
                 int TotalDiasMes = 0;
                 // Entry and exit in the same month count nights, so the exit day is excluded.
                 // Entry 3 and exit 10 give 7.
-                if (DiasMesin == MesAbuscar & DiasMesout == MesAbuscar)
-                    TotalDiasMes = checked(DiaOut - DiaIn);
+                if (MesIn == MesAbuscar && MesOut == MesAbuscar)
+                    TotalDiasMes = DiaOut - DiaIn;
                 // Entered earlier and left this month: days 1 through DiaOut.
-                if (DiasMesin < MesAbuscar & DiasMesout == MesAbuscar)
+                if (MesIn < MesAbuscar && MesOut == MesAbuscar)
                     TotalDiasMes = DiaOut;
                 // Spans the whole month, giving its full length.
-                if (DiasMesin < MesAbuscar & DiasMesout > MesAbuscar)
+                if (MesIn < MesAbuscar && MesOut > MesAbuscar)
                     TotalDiasMes = NumeroHastaFin;
                 // Entered this month and left later: inclusive to month end. In a 30-day month,
                 // entry 25 gives 6.
-                if (DiasMesin == MesAbuscar & DiasMesout > MesAbuscar)
-                    TotalDiasMes = checked(NumeroHastaFin - DiaIn + 1);
-                TotalDias = checked(TotalDias + TotalDiasMes);
+                if (MesIn == MesAbuscar && MesOut > MesAbuscar)
+                    TotalDiasMes = NumeroHastaFin - DiaIn + 1;
+                TotalDias = TotalDias + TotalDiasMes;
             }
 
-            TBDias.Text = Conversions.ToString(TotalDias);
+            TBDias.Text = TotalDias.ToString();
             MiAdaptadorDeDatos.Dispose();
         }
 
@@ -118,7 +116,7 @@ namespace Pacientes
             {
                 case 1:
                     {
-                        return checked(28 + EsBisiesto(SigloAno));
+                        return 28 + EsBisiesto(SigloAno);
                     }
                 case 0:
                 case 2:
@@ -144,8 +142,8 @@ namespace Pacientes
         {
             int Century, YearInCentury;
             Century = SigloAno / 100;
-            YearInCentury = checked(SigloAno - (Century * 100));
-            if ((YearInCentury > 0 && YearInCentury % 4 == 0) | (YearInCentury == 0 && Century % 4 == 0))
+            YearInCentury = SigloAno - (Century * 100);
+            if ((YearInCentury > 0 && YearInCentury % 4 == 0) || (YearInCentury == 0 && Century % 4 == 0))
                 return 1;
             return 0;
         }
